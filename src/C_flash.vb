@@ -16,4 +16,15 @@ Module C_flash
     '8192  'Array, das den Flash-Code speichert $0000-$1FFFh
     Public UpdateCode(8192) As String
 
+    ''' <summary>
+    ''' Fills UpdateCode(0) to UpdateCode(8191) from UpdateCode.bin in the program's folder, each
+    ''' line the next 16 bytes as 32 upper-case hex digits.
+    ''' </summary>
+    Public Sub InitCode()
+        Dim abCode() As Byte = IO.File.ReadAllBytes(IO.Path.Combine(My.Application.Info.DirectoryPath, "UpdateCode.bin"))
+        For i As Integer = 0 To 8191
+            UpdateCode(i) = BitConverter.ToString(abCode, i * 16, 16).Replace("-", "")
+        Next
+    End Sub
+
 End Module
