@@ -57,7 +57,7 @@ Public Module c_app
     Public sCheckSN1 = ""
     Public sCheckSN2 = ""
     Public boCheckAppTyp = True
-    Public sApptype = "Fxx LORSATO      "
+    Public sApptype = "Fxx LORSATO    "
 
     ''' <summary>
     ''' Liest die Bytes, welche die Version, die möglich "Features" und
