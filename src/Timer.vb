@@ -223,10 +223,11 @@ Module Timer
                             If sInfoString.Length <> 3 Then Exit Sub
                             erg = sInfoString.Substring(1, 1)
                             If erg = "Q" Then
-                                ' This writes the value "3" to item 0032. The next step depends on
-                                ' whether an M3M4 option is set.
+                                ' This writes the value "3" to item 0032. Only the V23 option goes
+                                ' on to the 0033 write; boM3M4Upgrade alone waits for the final
+                                ' acknowledgement.
                                 D2xxZugriff.boWrite_Data_String(Chr(1) & "300922" & "0032" & Chr(0) & "0001" & Chr(0) & "3" & Chr(3))
-                                If c_app.boM3M4Upgrade = True Or c_app.boM3M4UpdateV23Exhasutflasp = True Then
+                                If c_app.boM3M4UpdateV23Exhasutflasp = True Then
                                     infoNr = 16
                                 Else
                                     infoNr = 18
