@@ -5,7 +5,7 @@ Module D2xxZugriff
         Dim ftStatus As D2XX_mod.FT_STATUS
         Dim OUSBAnzahl As Integer = 0
         Const RawDevicename As Integer = 0
-        Dim Devicename As String = Space(3)
+        Dim Devicename As String = Space(64)
         Dim x As Integer
         Dim AWBeanfundenCount As Integer = 0
         'Check for devices
@@ -17,7 +17,7 @@ Module D2xxZugriff
                 ' counted.
                 ftStatus = D2XX_mod.FT_GetDeviceString(x, Devicename, D2XX_mod.FT_LIST_BY_INDEX Or D2XX_mod.FT_OPEN_BY_DESCRIPTION)
                 If (ftStatus = D2XX_mod.FT_STATUS.FT_OK) Then
-                    If (Devicename = Desc) Then
+                    If (Devicename.Split(Chr(0))(0) = Desc) Then
                         AWBeanfundenCount = AWBeanfundenCount + 1
                     End If
                 Else

@@ -40,8 +40,11 @@ Module D2XX_mod
         Return FT_STATUS.FT_OK
     End Function
 
-    Public Function FT_GetDeviceString(ByVal iIndex As Integer, ByRef sDescription As String, ByVal iFlags As Integer) As FT_STATUS
-        sDescription = Setting("DGA_CABLE", "DGA")
+    ''' <summary>Writes the description and its ending Chr(0) into the caller's buffer, which keeps its length; one too short is overrun.</summary>
+    Public Function FT_GetDeviceString(ByVal iIndex As Integer, ByRef sBuffer As String, ByVal iFlags As Integer) As FT_STATUS
+        Dim sDescription As String = Setting("DGA_CABLE", "DGA")
+        If sDescription.Length > sBuffer.Length Then Throw New AccessViolationException("The description overruns the buffer.")
+        sBuffer = (sDescription & ChrW(0)).PadRight(sBuffer.Length).Substring(0, sBuffer.Length)
         Return FT_STATUS.FT_OK
     End Function
 
