@@ -49,8 +49,8 @@ Public Class FormAwFlsh
         If boALPINA_N54_Update = False Then         'kein Update für Alpina B3 GT3 Motorkennung ?
             Dim sTextLine1 As String
 
-            ' sAppTyp must hold at least 9 characters, otherwise Substring throws.
-            Dim sAppTextMessage As String = sAppTyp.Substring(0, 9)
+            ' sAppTyp must hold at least 11 characters, otherwise Substring throws.
+            Dim sAppTextMessage As String = sAppTyp.Substring(0, 11)
 
             If sAppTextMessage = "Fxx LORSATO" Then
 

@@ -74,7 +74,7 @@ Module Timer
                         Case 2
                             ' In bootloader mode any length is accepted here.
                             If Not (sInfoString.Length = 12 Or sInfoString.Length = 15 Or bootloaderrun = True) Then Exit Sub
-                            Dim sSN As String = sInfoString.Substring(1, 10)
+                            Dim sSN As String = Mid(sInfoString, 2, 10)
                             ' The serial number must match one of the three allowed values. The
                             ' selected option then chooses which settings sequence runs before
                             ' flashing. On a mismatch nothing is sent and the unit stays at this
@@ -131,8 +131,10 @@ Module Timer
                             ' 15 characters from index 1 are compared. A mismatch only shows the
                             ' message and sends nothing.
                             If c_app.boALPINA_N54_Update = True Then
+                                If sInfoString.Length < 11 Then Exit Sub
                                 sType = sInfoString.Substring(2, 9)
                             Else
+                                If sInfoString.Length < 16 Then Exit Sub
                                 sType = sInfoString.Substring(1, 15)
                             End If
 
@@ -144,6 +146,7 @@ Module Timer
                                 FormAwFlsh.Meldung.Text = " Try to update worng Appication !"
                             End If
                         Case 4
+                            If sInfoString.Length < 6 Then Exit Sub
                             Dim sType As String = sInfoString.Substring(1, 5)
                             If sType = "F1EA0" Then
                                 sInfoString = ""
@@ -370,8 +373,8 @@ Module Timer
                                 End If
                             End If
                             If boBlash_S7_programmed = False Then ' if Blash C sector isnt flashed toflash it
+                                boBlash_S7_programmed = True
                                 If c_flash.boBlash_S7 = True And Aktsector = 7 Then
-                                    boBlash_S7_programmed = True
                                     send_selectsector_commando(Aktsector)
                                     DecodePhase = 4
                                     Exit Sub

@@ -139,10 +139,10 @@ Public Module c_app
         i = Convert.ToInt16(CStr(s0.Chars(18)) & CStr(s0.Chars(19)), 16)
         sAktAppVersion = sAktAppVersion & ChrW(i)
         sAktAppVersion2 = sAktAppVersion2 & ChrW(i)
-        ' The number is parsed with the current culture, where the comma must be the decimal
-        ' separator, so "3,50" gives 350. This must run before the next line replaces the comma
-        ' form.
-        iAktAppVersion = CInt(Convert.ToDouble(sAktAppVersion) * 100)
+        ' The number is parsed as German, where the comma is the decimal separator, so "3,50"
+        ' gives 350 whatever the current culture. This must run before the next line replaces the
+        ' comma form.
+        iAktAppVersion = CInt(Convert.ToDouble(sAktAppVersion, New Globalization.CultureInfo("de-DE")) * 100)
         sAktAppVersion = sAktAppVersion2
 
 #End Region

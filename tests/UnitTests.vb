@@ -26,9 +26,12 @@ Public Class UnitTests
         sInfoString = ""
         boBlash_S5_programmed = False
         boBlash_S6_programmed = False
+        boBlash_S7_programmed = False
         boBlash_S8_programmed = False
         boBlash_S9_programmed = False
         boBlash_S10_programmed = False
+        c_flash.boBlash_S5 = True
+        c_flash.boBlash_S8 = False
     End Sub
 
     Private Function MakeForm() As FormAwFlsh
@@ -54,7 +57,9 @@ Public Class UnitTests
     <Fact>
     Public Sub ShowsTheShippedImagesInfo()
         Dim form As FormAwFlsh = MakeForm()
-        Assert.Equal("Fxx LORSATO      PRO V3.50", form.Text)
+        Assert.Equal("Fxx LORSATO      V3.50", form.Text)
+        Assert.Equal("Fxx M3/4 Version", form.Label1.Text)
+        Assert.Equal("active", form.Label2.Text)
         Assert.Equal("3.50", form.Label6.Text)
         Assert.Equal("5Ah", form.Label5.Text)
         Assert.Equal("DGA found.", form.BLVersion.Text)
@@ -64,6 +69,7 @@ Public Class UnitTests
     Public Sub GetAppInfoClearsFlagsAndTakesTypeAndChecksumAsText()
         c_app.boPro = True
         c_app.boDPF = True
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("en-US")
         UpdateCode(8190) = "FFFFFFFFFFFF332E3530FF0201000046"
         UpdateCode(8191) = "414243444546474849505152535455ZZ"
         getAppInfo()
@@ -73,6 +79,7 @@ Public Class UnitTests
         Assert.Equal("FABCDEFGHIPQRSTU", c_app.sAppTyp)
         Assert.Equal("ZZh", c_app.sCS)
         Assert.Equal("3.50", c_app.sAktAppVersion)
+        Assert.Equal(350, c_app.iAktAppVersion)
     End Sub
 
     <Fact>
@@ -96,9 +103,10 @@ Public Class UnitTests
     End Sub
 
     <Theory>
-    <InlineData("2.30")>
-    <InlineData("x.xx")>
-    Public Sub FlashesSectors4And5WithTheImage(ByVal sAppVersion As String)
+    <InlineData("2.30", "", 5)>
+    <InlineData("x.xx", "x", 5)>
+    <InlineData("2.30", "", 8)>
+    Public Sub FlashesSector4AndTheNextEnabledWithTheImage(ByVal sAppVersion As String, ByVal sSerial As String, ByVal iSector As Integer)
         ' Lines 0 to 8189 differ from each other; the info lines stay those shipped.
         Dim sImage As String = IO.Path.Combine(MeldaLia.My.MyProject.Application.Info.DirectoryPath, "UpdateCode.bin")
         Dim abImage() As Byte = IO.File.ReadAllBytes(sImage)
@@ -109,12 +117,30 @@ Public Class UnitTests
         Dim sFlash As String = IO.Path.GetTempFileName()
         Environment.SetEnvironmentVariable("DGA_FLASH", sFlash)
         Environment.SetEnvironmentVariable("DGA_APP", sAppVersion)
+        Environment.SetEnvironmentVariable("DGA_SERIAL", sSerial)
+        c_flash.boBlash_S5 = iSector = 5
+        c_flash.boBlash_S8 = iSector = 8
         Dim form As FormAwFlsh = MakeForm()
         RunToRest(form)
         Assert.Equal("Update finished.", form.Meldung.Text)
         Assert.Equal(100, form.ProgressBar_Flash.Value)
-        Assert.Equal(abImage, IO.File.ReadAllBytes(sFlash).Skip(4 * 65536).Take(2 * 65536).ToArray())
+        Dim abFlash() As Byte = IO.File.ReadAllBytes(sFlash)
+        Assert.Equal(abImage.Take(2 * 65536), abFlash.Skip(4 * 65536).Take(65536).Concat(abFlash.Skip(iSector * 65536).Take(65536)))
         IO.File.Delete(sFlash)
+    End Sub
+
+    <Theory>
+    <InlineData(3, "Fxx LOR", "SATO    ")>
+    <InlineData(4, "F1", "EA0")>
+    Public Sub TakesATypeReplyThatComesInPieces(ByVal iInfoNr As Integer, ByVal sFirst As String, ByVal sRest As String)
+        boOPENGeraet("DGA")
+        infoNr = iInfoNr
+        EmpfangsQueue.Enqueue(ChrW(1) & sFirst)
+        EmpfangsQueue.Enqueue(sRest & ChrW(3))
+        MeldaLia.Timer.DecodeUSBData()
+        MeldaLia.Timer.DecodeUSBData()
+        Assert.Equal(1, DecodePhase)
+        Assert.Equal("3001", Requests())
     End Sub
 
     <Theory>
