@@ -2,8 +2,8 @@ Module Timer
     Public EmpfangsQueue As New Queue(500)
     Public DecodePhase As Integer = 0
     Public infoNr As Integer = 0
-    Public iThisAppVersioan As Integer
-    Public sThisAppVersioan As String
+    Public iThisAppVersion As Integer
+    Public sThisAppVersion As String
     Public bootloaderrun As Boolean
     Public sInfoString As String = ""
   
@@ -60,9 +60,9 @@ Module Timer
                             ' Otherwise characters 1 and 3 form the version: a payload "2.30"
                             ' gives "23", which is 23.
                             If (sInfoString.Chars(1) <> "x") Then
-                                sThisAppVersioan = sInfoString.Chars(1).ToString & sInfoString.Chars(3).ToString
+                                sThisAppVersion = sInfoString.Chars(1).ToString & sInfoString.Chars(3).ToString
 
-                                iThisAppVersioan = Int(sThisAppVersioan)
+                                iThisAppVersion = Int(sThisAppVersion)
                                 bootloaderrun = False
                             Else
                                 bootloaderrun = True
@@ -86,7 +86,7 @@ Module Timer
                                     If c_app.boECURuecksetzer = True Then
                                         infoNr = 5
                                         D2xxZugriff.boWrite_Data_String(Chr(1) & "30090" & Chr(3))
-                                    ElseIf c_app.boM3M4UpdateV23Exhasutflasp = True Or c_app.boM3M4Upgrade = True Then
+                                    ElseIf c_app.boM3M4UpdateV23ExhaustFlap = True Or c_app.boM3M4Upgrade = True Then
                                         infoNr = 15
                                         D2xxZugriff.boWrite_Data_String(Chr(1) & "30090" & Chr(3))
                                     ElseIf c_app.boExhaustFlapUpdate = True Then
@@ -230,7 +230,7 @@ Module Timer
                                 ' on to the 0033 write; boM3M4Upgrade alone waits for the final
                                 ' acknowledgement.
                                 D2xxZugriff.boWrite_Data_String(Chr(1) & "300922" & "0032" & Chr(0) & "0001" & Chr(0) & "3" & Chr(3))
-                                If c_app.boM3M4UpdateV23Exhasutflasp = True Then
+                                If c_app.boM3M4UpdateV23ExhaustFlap = True Then
                                     infoNr = 16
                                 Else
                                     infoNr = 18
@@ -244,7 +244,7 @@ Module Timer
                             ' There are two ways in. After case 15 the reply is "1" from that
                             ' write. The exhaust-flap path comes straight from case 2 and answers
                             ' its 30090 request with "Q".
-                            If (erg = "1" And c_app.boM3M4UpdateV23Exhasutflasp = True) Or (erg = "Q" And c_app.boExhaustFlapUpdate = True) Then
+                            If (erg = "1" And c_app.boM3M4UpdateV23ExhaustFlap = True) Or (erg = "Q" And c_app.boExhaustFlapUpdate = True) Then
                                 sInfoString = ""
                                 D2xxZugriff.boWrite_Data_String(Chr(1) & "300922" & "0033" & Chr(0) & "0001" & Chr(0) & "U" & Chr(3))
                                 ' The 0034 write runs only with boNo14MileScreen. Otherwise the

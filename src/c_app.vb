@@ -46,7 +46,7 @@ Public Module c_app
     ' Enthält ein Code-Feature ein zusätzliches Feature
     ' </summary>
     Public boALPINA_N54_Update = False
-    Public boM3M4UpdateV23Exhasutflasp = False
+    Public boM3M4UpdateV23ExhaustFlap = False
     Public boNo14MileScreen = False
     Public boExhaustFlapUpdate = False
     Public boM3M4Upgrade = False

@@ -13,7 +13,7 @@ Public Class UnitTests
         For Each sName As String In {"DGA_CABLE", "DGA_APP", "DGA_SERIAL", "DGA_TYPE", "DGA_FLASH"}
             Environment.SetEnvironmentVariable(sName, Nothing)
         Next
-        c_app.boM3M4UpdateV23Exhasutflasp = False
+        c_app.boM3M4UpdateV23ExhaustFlap = False
         c_app.boNo14MileScreen = False
         c_app.boExhaustFlapUpdate = False
         c_app.boM3M4Upgrade = False
@@ -154,7 +154,7 @@ Public Class UnitTests
         c_app.boCheckSN = True
         c_app.boECURuecksetzer = sOption = "ECU"
         c_app.boM3M4Upgrade = sOption = "M3M4"
-        c_app.boM3M4UpdateV23Exhasutflasp = sOption = "V23"
+        c_app.boM3M4UpdateV23ExhaustFlap = sOption = "V23"
         c_app.boNo14MileScreen = sOption = "V23"
         c_app.boExhaustFlapUpdate = sOption = "Flap"
         Dim form As FormAwFlsh = MakeForm()
