@@ -69,13 +69,13 @@ Module D2xxZugriff
 
     Function boWrite_Data_String(ByVal StringData As String) As Integer
         Dim ftStatus As FT_STATUS 'An status value 
-        Dim RxBytes As Integer
-        Dim TxBytes As Integer
+        Dim Write_Count As Integer
+        Dim BytesWritten As Integer
 
         ' The length in characters is passed as the count to send.
-        RxBytes = Len(StringData)
+        Write_Count = Len(StringData)
         'Write characters at customer defined speed.
-        ftStatus = FT_Write_String(FT_Handle, StringData, RxBytes, TxBytes)
+        ftStatus = FT_Write_String(FT_Handle, StringData, Write_Count, BytesWritten)
 
         If (ftStatus = FT_STATUS.FT_OK) Then
             boWrite_Data_String = 1

@@ -317,18 +317,18 @@ Module Timer
                 Case 5
                     Dim ret As Integer
                     If sData.Length <> 3 Then Exit Sub
-                    Dim selectedsector As Byte
+                    Dim lengthbyte As Byte
                     Dim b1, b2 As String
                     ' The two reply bytes are the programmed length, high byte first. 0x20 and
                     ' 0x00 give "2000", which is 8192, the length sent when the sector was
                     ' selected.
-                    selectedsector = Convert.ToByte(sData.Substring(1, 1).Chars(0))
-                    b1 = Hex(selectedsector)
+                    lengthbyte = Convert.ToByte(sData.Substring(1, 1).Chars(0))
+                    b1 = Hex(lengthbyte)
                     If b1.Length = 1 Then
                         b1 = "0" & b1
                     End If
-                    selectedsector = Convert.ToByte(sData.Substring(2, 1).Chars(0))
-                    b2 = Hex(selectedsector)
+                    lengthbyte = Convert.ToByte(sData.Substring(2, 1).Chars(0))
+                    b2 = Hex(lengthbyte)
                     If b2.Length = 1 Then
                         b2 = "0" & b2
                     End If
