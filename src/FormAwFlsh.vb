@@ -1,6 +1,3 @@
-Imports System.Threading
-Imports System.ComponentModel
-Imports Microsoft.Win32
 ''' <summary>
 ''' Main form: opens the first of four device names that answers, shows its info and polls replies
 ''' with MainTimer.
@@ -68,7 +65,6 @@ Public Class FormAwFlsh
                 End If
 
                 Label_ExtKit.Visible = False
-                Label_ExtKit.Visible = False
 
                 Label3.Visible = False
                 Label4.Visible = False
@@ -84,7 +80,7 @@ Public Class FormAwFlsh
                 Else
                     Label1.Text = "BASIC"
                 End If
-                sTextLine1 = sAppTyp & " " & Label1.Text.ToString & " V" & sAktAppVersion
+                sTextLine1 = sAppTyp & " " & Label1.Text & " V" & sAktAppVersion
                 Text = sTextLine1
 
                 If boDGK Then
@@ -111,7 +107,6 @@ Public Class FormAwFlsh
             Label5.Text = sCS
             Label6.Text = sAktAppVersion
         Else
-            Label_ExtKit.Visible = False
             Label_ExtKit.Visible = False
             Label1.Visible = False
             Label2.Visible = False
@@ -146,7 +141,7 @@ Public Class FormAwFlsh
 
 
         Else
-            MsgBox("no DGA found !?", vbExclamation, )
+            MsgBox("no DGA found !?", vbExclamation)
         End If
     End Sub
 

@@ -33,8 +33,8 @@ Module Loader
         ' The length goes out as two bytes, high byte first, taken from the first four hex digits.
         ' 8192 is "2000", so 0x20 then 0x00 are sent. The value needs at least four hex digits.
         hexprog = Hex(progleange)
-        prog1 = Convert.ToInt16(hexprog.Chars(0).ToString & hexprog.Chars(1).ToString, 16)
-        prog2 = Convert.ToInt16(hexprog.Chars(2).ToString & hexprog.Chars(3).ToString, 16)
+        prog1 = Convert.ToInt16(hexprog.Chars(0) & hexprog.Chars(1), 16)
+        prog2 = Convert.ToInt16(hexprog.Chars(2) & hexprog.Chars(3), 16)
         FT_Out_Buffer(0) = prog1
         FT_Out_Buffer(1) = prog2
         D2xxZugriff.Write_Data_Bytes(2)
@@ -53,7 +53,7 @@ Module Loader
             temp = UpdateCode(ProgLine)
             s = 0
             For i = 0 To temp.Length / 2 - 1
-                hexhex = temp.Chars(s).ToString & temp.Chars(s + 1).ToString
+                hexhex = temp.Chars(s) & temp.Chars(s + 1)
 
                 s = s + 2
                 hexind = Convert.ToInt16(hexhex, 16)

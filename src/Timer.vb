@@ -19,11 +19,8 @@ Module Timer
     ''' call, so a reply split across reads arrives in pieces.
     ''' </summary>
     Public Sub GetUSBData()
-        Dim ret As Integer = D2xxZugriff.Read_Data_String()
-        If ret > 0 Then
+        If D2xxZugriff.Read_Data_String() > 0 Then
             EmpfangsQueue.Enqueue(D2xxZugriff.sRXString)
-        Else
-            ret = 1
         End If
     End Sub
     ''' <summary>
@@ -60,7 +57,7 @@ Module Timer
                             ' Otherwise characters 1 and 3 form the version: a payload "2.30"
                             ' gives "23", which is 23.
                             If (sInfoString.Chars(1) <> "x") Then
-                                sThisAppVersion = sInfoString.Chars(1).ToString & sInfoString.Chars(3).ToString
+                                sThisAppVersion = sInfoString.Chars(1) & sInfoString.Chars(3)
 
                                 iThisAppVersion = Int(sThisAppVersion)
                                 bootloaderrun = False
@@ -212,13 +209,10 @@ Module Timer
                             If sInfoString.Length <> 3 Then Exit Sub
                             erg = sInfoString.Substring(1, 1)
                             If erg = "1" Then
-                                Dim asd As String
-                                infoNr = 10
                                 sInfoString = ""
                                 Dim tmpSn As String
                                 tmpSn = "0000000288DGA"
-                                asd = Chr(1) + "3009220000" + Chr(0) + "13" + Chr(0) + tmpSn + Chr(3)
-                                D2xxZugriff.boWrite_Data_String(asd)
+                                D2xxZugriff.boWrite_Data_String(Chr(1) + "3009220000" + Chr(0) + "13" + Chr(0) + tmpSn + Chr(3))
                                 infoNr = 14
                             End If
                         Case 15
@@ -254,7 +248,6 @@ Module Timer
                                 Else
                                     infoNr = 18
                                 End If
-                                sInfoString = ""
                             End If
                         Case 17
                             Dim erg As String
@@ -264,7 +257,6 @@ Module Timer
                                 sInfoString = ""
                                 D2xxZugriff.boWrite_Data_String(Chr(1) & "300922" & "0034" & Chr(0) & "0001" & Chr(0) & "3" & Chr(3))
                                 infoNr = 18
-                                sInfoString = ""
                             End If
                         Case 18
                             ' Every settings path ends here. Once the last write reports "1", 3001
@@ -307,9 +299,8 @@ Module Timer
                 Case 4 ' sector selected
                     Dim selectedsector As Byte
                     If sData.Length <> 2 Then Exit Sub
-                    Dim tempSrt As String = sData.Substring(1, 1)
                     ' The second character's code is the sector number as a byte, not a digit.
-                    selectedsector = Convert.ToByte(tempSrt.Chars(0))
+                    selectedsector = Convert.ToByte(sData.Chars(1))
                     If selectedsector = Aktsector Then
                         send_progleange_commando(8192)
                         DecodePhase = 5
@@ -322,12 +313,12 @@ Module Timer
                     ' The two reply bytes are the programmed length, high byte first. 0x20 and
                     ' 0x00 give "2000", which is 8192, the length sent when the sector was
                     ' selected.
-                    lengthbyte = Convert.ToByte(sData.Substring(1, 1).Chars(0))
+                    lengthbyte = Convert.ToByte(sData.Chars(1))
                     b1 = Hex(lengthbyte)
                     If b1.Length = 1 Then
                         b1 = "0" & b1
                     End If
-                    lengthbyte = Convert.ToByte(sData.Substring(2, 1).Chars(0))
+                    lengthbyte = Convert.ToByte(sData.Chars(2))
                     b2 = Hex(lengthbyte)
                     If b2.Length = 1 Then
                         b2 = "0" & b2

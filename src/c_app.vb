@@ -79,7 +79,7 @@ Public Module c_app
         ' before any flag is set, so the flags keep their values from the previous call.
         s1 = UpdateCode(8191)
         'bestimmt Pro-Software
-        s2 = CStr(s0.Chars(23))
+        s2 = s0.Chars(23)
         ' Only the exact digit 1 sets a flag. Any other character clears it, so each call
         ' overwrites all four flags.
         If s2 = "1" Then  'Pro-Software
@@ -88,55 +88,55 @@ Public Module c_app
             boPro = False
         End If
         'bestimmt DGK-Software
-        s2 = CStr(s0.Chars(25))
+        s2 = s0.Chars(25)
         If s2 = "1" Then  'DGK-Software
             boDGK = True
         Else
             boDGK = False
         End If
         'bestimmt DPF-Software
-        s2 = CStr(s0.Chars(27))
+        s2 = s0.Chars(27)
         If s2 = "1" Then  'DPF-Software
             boDPF = True
         Else
             boDPF = False
         End If
         'bestimmt ExtKit-Software
-        s2 = CStr(s0.Chars(29))
+        s2 = s0.Chars(29)
         If s2 = "1" Then  'verlängerte (Schalt- und Geschwindigkeits-) Kalibrierung (31,7m/51,6m)?
             boExtKit = True
         Else
             boExtKit = False
         End If
         'CheckSum
-        s2 = CStr(s1.Chars(30)) & CStr(s1.Chars(31)) & "h"
+        s2 = s1.Chars(30) & s1.Chars(31) & "h"
         ' The two checksum digits are copied as text and not checked as hex.
         sCS = s2
         'bestimmt die AppTyp-Kennung
-        i = Convert.ToInt16(CStr(s0.Chars(30)) & CStr(s0.Chars(31)), 16)
+        i = Convert.ToInt16(s0.Chars(30) & s0.Chars(31), 16)
         sAppTyp = ChrW(i)
         'hier soll auch der HW-Typ der Zieleinheit gelesen werden: $00 = N47, $56 = N54, $59 = N55, $30 = S85
         For j = 0 To 29 Step 2
             ' Positions 0 to 29 add 15 characters, so a successful read leaves sAppTyp 16
             ' characters long.
-            i = Convert.ToInt16(CStr(s1.Chars(j)) & CStr(s1.Chars(j + 1)), 16)
+            i = Convert.ToInt16(s1.Chars(j) & s1.Chars(j + 1), 16)
             sAppTyp = sAppTyp & ChrW(i)
         Next
         'aktuelle Codeversion & Werteoffset
         'bestimmt die aktuelle Codeversion des DB-s-Codes
         'BA000h = $38, BA001h = $2c, BE000h = ,, = $30, BE001h =,, = $2e, BE002h =,, = $35
         'BE003h = ,, = $41, BE004h =,, = $33, BE005h =,, = $38, BE006h =,, = $2e, BE007h = ,, = $00
-        i = Convert.ToInt16(CStr(s0.Chars(12)) & CStr(s0.Chars(13)), 16)
+        i = Convert.ToInt16(s0.Chars(12) & s0.Chars(13), 16)
         ' The comma form drops the second byte. Only sAktAppVersion2 keeps all four.
         sAktAppVersion = ChrW(i)
         sAktAppVersion2 = ChrW(i)
-        i = Convert.ToInt16(CStr(s0.Chars(14)) & CStr(s0.Chars(15)), 16)
+        i = Convert.ToInt16(s0.Chars(14) & s0.Chars(15), 16)
         sAktAppVersion = sAktAppVersion & ","
         sAktAppVersion2 = sAktAppVersion2 & ChrW(i)
-        i = Convert.ToInt16(CStr(s0.Chars(16)) & CStr(s0.Chars(17)), 16)
+        i = Convert.ToInt16(s0.Chars(16) & s0.Chars(17), 16)
         sAktAppVersion = sAktAppVersion & ChrW(i)
         sAktAppVersion2 = sAktAppVersion2 & ChrW(i)
-        i = Convert.ToInt16(CStr(s0.Chars(18)) & CStr(s0.Chars(19)), 16)
+        i = Convert.ToInt16(s0.Chars(18) & s0.Chars(19), 16)
         sAktAppVersion = sAktAppVersion & ChrW(i)
         sAktAppVersion2 = sAktAppVersion2 & ChrW(i)
         ' The number is parsed as German, where the comma is the decimal separator, so "3,50"
